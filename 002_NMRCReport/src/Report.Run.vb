@@ -464,7 +464,7 @@ Public Class ReportRun : Inherits Report
 
                 ' A stored value that isn't a valid GUID string throws here, and load returns
                 ' False.
-                l_guid = New System.Guid(vector(0)(ERM_P_UUID).as_string()) 'changes the buidle uuid to string uuid
+                l_guid = New System.Guid(CStr(vector(0)(ERM_P_UUID).as_string())) 'changes the buidle uuid to string uuid
 
                 m_runuuid = l_guid
 
