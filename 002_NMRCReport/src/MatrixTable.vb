@@ -839,7 +839,7 @@ Public Class MatrixTable
         tpriority = idList(ReportRunPar.load("priorityref", reportrunref, nmdbsrvname, ""))
         ' The reference is free text, so it is not passed through idList. It is matched as one
         ' quoted value with single quotes doubled.
-        treference = ReportRunPar.load("reference ", reportrunref, nmdbsrvname, "")
+        treference = ReportRunPar.load("reference", reportrunref, nmdbsrvname, "")
         tdepartment = idList(ReportRunPar.load("departmentref", reportrunref, nmdbsrvname, ""))
         tcompanygroup = idList(ReportRunPar.load("customergroupref", reportrunref, nmdbsrvname, ""))
         tworkflowtype = idList(ReportRunPar.load("workflowtyperef", reportrunref, nmdbsrvname, ""))
