@@ -6,27 +6,22 @@ Partial Public Class Report
     ''' at its default; no matching record, or a failure, is logged and leaves every field as it is.
     ''' </summary>
     Protected Sub init(ByVal reportref As Long, Optional ByVal nmdbsrvname As String = "")
-        Try
-            Dim l_cndFilter As tgnmdblib.CndFilter = New tgnmdblib.CndFilterClass
-            l_cndFilter(P_ID).eq(CInt(reportref))
-            readReport(l_cndFilter, "id: """ & reportref & """", nmdbsrvname)
-        Catch ex As Exception
-            Dim LogFile As New NMRCBase.LogFile
-            LogFile.errorLog(ex.ToString, LOG_CAT, "report.init", 0)
-        End Try
+        readReport(P_ID, reportref, nmdbsrvname)
     End Sub
 
     ''' <summary>
     ''' Like init, but finds the report by its uuid.
     ''' </summary>
     Protected Sub initByUUID(ByVal reportuuid As String, Optional ByVal nmdbsrvname As String = "")
-        Dim l_cndFilter As tgnmdblib.CndFilter = New tgnmdblib.CndFilterClass
-        l_cndFilter(ERM_P_UUID).eq(reportuuid)
-        readReport(l_cndFilter, "uuid: """ & reportuuid & """", nmdbsrvname)
+        readReport(ERM_P_UUID, reportuuid, nmdbsrvname)
     End Sub
 
-    Private Sub readReport(ByVal l_cndFilter As tgnmdblib.CndFilter, ByVal key As String, ByVal nmdbsrvname As String)
+    Private Sub readReport(ByVal keyProp As Integer, ByVal key As Object, ByVal nmdbsrvname As String)
         Try
+            Dim l_cndFilter As tgnmdblib.CndFilter = New tgnmdblib.CndFilterClass
+            ' An id is narrowed with CInt like the other id filters; one beyond Int32 throws and is logged below.
+            l_cndFilter(keyProp).eq(If(keyProp = P_ID, CInt(key), key))
+
             Dim l_getFilter As tgnmdblib.GetFilter = New tgnmdblib.GetFilterClass
             l_getFilter.ObjectType = O_ERMREPORT
 
@@ -35,7 +30,7 @@ Partial Public Class Report
 
             If vector.size = 0 Then
                 Dim logger As New NMRCBase.LogFile
-                logger.errorLog("Error while reading Report " & key & " ", LOG_CAT, "NMRCReport.Report.init", 0)
+                logger.errorLog("Error while reading Report: """ & key & """ ", LOG_CAT, "NMRCReport.Report.init", 0)
                 Exit Sub
             End If
 
