@@ -104,10 +104,14 @@ Namespace NMRCReport
             Return LoadSubscriptions(url).Root.Elements().Where(Function(e) e.@Report = report).ToList()
         End Function
 
-        Function FindSubscription(ByVal url As String, ByVal id As String) As XElement
-            Dim found = LoadSubscriptions(url).Root.Elements().FirstOrDefault(Function(e) e.@ID = id)
+        Private Function Find(ByVal doc As XDocument, ByVal id As String) As XElement
+            Dim found = doc.Root.Elements().FirstOrDefault(Function(e) e.@ID = id)
             If found Is Nothing Then Throw New Exception("The subscription '" & id & "' cannot be found.")
             Return found
+        End Function
+
+        Function FindSubscription(ByVal url As String, ByVal id As String) As XElement
+            Return Find(LoadSubscriptions(url), id)
         End Function
 
         Private Sub Fill(ByVal e As XElement, ByVal settings As Object, ByVal description As String, ByVal eventType As String, ByVal matchData As String, ByVal parameters As IEnumerable)
@@ -137,16 +141,13 @@ Namespace NMRCReport
 
         Sub SetSubscription(ByVal url As String, ByVal id As String, ByVal settings As Object, ByVal description As String, ByVal eventType As String, ByVal matchData As String, ByVal parameters As IEnumerable)
             Dim doc As XDocument = LoadSubscriptions(url)
-            Dim e = doc.Root.Elements().FirstOrDefault(Function(x) x.@ID = id)
-            If e Is Nothing Then Throw New Exception("The subscription '" & id & "' cannot be found.")
-            Fill(e, settings, description, eventType, matchData, parameters)
+            Fill(Find(doc, id), settings, description, eventType, matchData, parameters)
             doc.Save(SubscriptionFile(url))
         End Sub
 
         Sub DeleteSubscription(ByVal url As String, ByVal id As String)
             Dim doc As XDocument = LoadSubscriptions(url)
-            FindSubscription(url, id)
-            doc.Root.Elements().Where(Function(x) x.@ID = id).Remove()
+            Find(doc, id).Remove()
             doc.Save(SubscriptionFile(url))
         End Sub
 

@@ -101,7 +101,7 @@ Namespace tgnmdblib
         Friend Function Holds(ByVal actual As Object) As Boolean
             Select Case Kind
                 Case CND_TYPE.CND_EQ
-                    If TypeOf Value Is Array AndAlso Not TypeOf Value Is Byte() Then
+                    If TypeOf Value Is Array Then
                         For Each one As Object In DirectCast(Value, Array)
                             If Compare(actual, one) = 0 Then Return True
                         Next
