@@ -54,6 +54,10 @@ Namespace NMRCReport.RS2008Service
             Warnings = New Warning() {}
             Return ReportServerStandIn.Render(Url, Execution().Key, Format, Execution().Value, Extension, MimeType, StreamIds)
         End Function
+
+        Public Function RenderStream(ByVal Format As String, ByVal StreamID As String, ByVal DeviceInfo As String, ByRef Encoding As String, ByRef MimeType As String) As Byte()
+            Return ReportServerStandIn.RenderStream(Url, Execution().Key, StreamID, MimeType)
+        End Function
     End Class
 
 End Namespace

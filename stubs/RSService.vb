@@ -58,35 +58,43 @@ Namespace NMRCReport.RSService
     Public Class ReportingService
         Inherits SoapHttpClientProtocol
 
+        ''' <summary>The execution endpoint offers none of this client's calls: there they fail as on a server.</summary>
+        Private Function Service() As String
+            If Url IsNot Nothing AndAlso Url.EndsWith("/ReportExecution2005.asmx", StringComparison.OrdinalIgnoreCase) Then
+                Throw New SoapException("The operation is not offered at " & Url & ".", SoapException.ClientFaultCode)
+            End If
+            Return Url
+        End Function
+
         Public Function ListChildren(ByVal Item As String, ByVal Recursive As Boolean) As CatalogItem()
-            Return ReportServerStandIn.Catalog(Url, Item, Recursive).Select(Function(c) New CatalogItem With {.Name = c(0), .Path = c(1), .Type = If(c(2), ItemTypeEnum.Folder, ItemTypeEnum.Report)}).ToArray()
+            Return ReportServerStandIn.Catalog(Service(), Item, Recursive).Select(Function(c) New CatalogItem With {.Name = c(0), .Path = c(1), .Type = If(c(2), ItemTypeEnum.Folder, ItemTypeEnum.Report)}).ToArray()
         End Function
 
         Public Function GetReportParameters(ByVal Report As String, ByVal HistoryID As String, ByVal ForRendering As Boolean, ByVal Values As ParameterValue(), ByVal Credentials As Object) As ReportParameter()
-            Return ReportServerStandIn.ParameterNames(Url, Report).Select(Function(n) New ReportParameter With {.Name = n}).ToArray()
+            Return ReportServerStandIn.ParameterNames(Service(), Report).Select(Function(n) New ReportParameter With {.Name = n}).ToArray()
         End Function
 
         Public Function Render(ByVal Report As String, ByVal Format As String, ByVal HistoryID As String, ByVal DeviceInfo As String, ByVal Parameters As ParameterValue(), ByVal Credentials As Object, ByVal ShowHideToggle As String, ByRef Extension As String, ByRef MimeType As String, ByRef ParametersUsed As ParameterValue(), ByRef Warnings As Warning(), ByRef StreamIds As String()) As Byte()
             ParametersUsed = Parameters
             Warnings = New Warning() {}
-            Return ReportServerStandIn.Render(Url, Report, Format, Parameters, Extension, MimeType, StreamIds)
+            Return ReportServerStandIn.Render(Service(), Report, Format, Parameters, Extension, MimeType, StreamIds)
         End Function
 
         Public Function RenderStream(ByVal Report As String, ByVal Format As String, ByVal StreamID As String, ByVal HistoryID As String, ByVal DeviceInfo As String, ByVal Parameters As ParameterValue(), ByRef Encoding As String, ByRef MimeType As String) As Byte()
-            Return ReportServerStandIn.RenderStream(Url, Report, StreamID, MimeType)
+            Return ReportServerStandIn.RenderStream(Service(), Report, StreamID, MimeType)
         End Function
 
         Public Function CreateSubscription(ByVal Report As String, ByVal ExtensionSettings As ExtensionSettings, ByVal Description As String, ByVal EventType As String, ByVal MatchData As String, ByVal Parameters As ParameterValue()) As String
-            Return ReportServerStandIn.CreateSubscription(Url, Report, ExtensionSettings, Description, EventType, MatchData, Parameters)
+            Return ReportServerStandIn.CreateSubscription(Service(), Report, ExtensionSettings, Description, EventType, MatchData, Parameters)
         End Function
 
         Public Function ListSubscriptions(ByVal Report As String, ByVal Owner As String) As Subscription()
-            Return ReportServerStandIn.Subscriptions(Url, Report).Select(Function(e) New Subscription With {.SubscriptionID = e.@ID, .LastExecuted = ReportServerStandIn.LastExecuted(e).GetValueOrDefault(), .LastExecutedSpecified = ReportServerStandIn.LastExecuted(e).HasValue}).ToArray()
+            Return ReportServerStandIn.Subscriptions(Service(), Report).Select(Function(e) New Subscription With {.SubscriptionID = e.@ID, .LastExecuted = ReportServerStandIn.LastExecuted(e).GetValueOrDefault(), .LastExecutedSpecified = ReportServerStandIn.LastExecuted(e).HasValue}).ToArray()
         End Function
 
         ''' <summary>Returns the owner; the other properties come back through the ByRef arguments.</summary>
         Public Function GetSubscriptionProperties(ByVal SubscriptionID As String, ByRef ExtensionSettings As ExtensionSettings, ByRef Description As String, ByRef Active As Object, ByRef Status As String, ByRef EventType As String, ByRef MatchData As String, ByRef Parameters As ParameterValue()) As String
-            Dim e = ReportServerStandIn.FindSubscription(Url, SubscriptionID)
+            Dim e = ReportServerStandIn.FindSubscription(Service(), SubscriptionID)
             ExtensionSettings = New ExtensionSettings With {.Extension = e.@Extension, .ParameterValues = e.<Setting>.Select(Function(s) CType(New ParameterValue With {.Name = s.@Name, .Value = s.@Value}, ParameterValueOrFieldReference)).ToArray()}
             Description = e.@Description
             Active = True
@@ -98,11 +106,11 @@ Namespace NMRCReport.RSService
         End Function
 
         Public Sub SetSubscriptionProperties(ByVal SubscriptionID As String, ByVal ExtensionSettings As ExtensionSettings, ByVal Description As String, ByVal EventType As String, ByVal MatchData As String, ByVal Parameters As ParameterValue())
-            ReportServerStandIn.SetSubscription(Url, SubscriptionID, ExtensionSettings, Description, EventType, MatchData, Parameters)
+            ReportServerStandIn.SetSubscription(Service(), SubscriptionID, ExtensionSettings, Description, EventType, MatchData, Parameters)
         End Sub
 
         Public Sub DeleteSubscription(ByVal SubscriptionID As String)
-            ReportServerStandIn.DeleteSubscription(Url, SubscriptionID)
+            ReportServerStandIn.DeleteSubscription(Service(), SubscriptionID)
         End Sub
     End Class
 

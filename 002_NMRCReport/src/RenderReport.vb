@@ -32,7 +32,7 @@ Public Class RenderReport
             m_rs2008.Url = urlService(m_nmdbsrvname)
 
             Dim networkCredentialRS As New System.Net.NetworkCredential
-            networkCredentialRS = getRSCredential()
+            networkCredentialRS = getRSCredential(m_nmdbsrvname)
 
             ' With no RS_USER configured, the process's default credentials are used instead of a
             ' stored account.
@@ -198,9 +198,8 @@ Public Class RenderReport
                 If IsNumeric(renderformats(i)) Then
                     renderformat.load(renderformats(i))
                     If writeRenderFile(renderformat, reportrun, pvParameters, pvParameters_RS2008, ReportDir, m_nmdbsrvname) Then
-                        ' The flag is reassigned for each numeric format, so it holds the outcome
-                        ' of the last one processed.
-                        successsavingreportrun = renderedreportrun.save(renderformat.Format, reportrunref, m_nmdbsrvname)
+                        ' A format that failed before keeps the flag False.
+                        successsavingreportrun = renderedreportrun.save(renderformat.Format, reportrunref, m_nmdbsrvname) And successsavingreportrun
                     Else
                         successsavingreportrun = False
                     End If
@@ -428,14 +427,18 @@ Public Class RenderReport
             'Get and write additional images 
             For Each streamID As String In streamIDs
                 m_logfile.debugLog("write additional images", , LOG_CAT, "NMRCReport.RenderReport.writeRenderFile")
-                ' Images are always fetched through the older service client and saved under their
-                ' stream ID in the images subfolder.
-                renderReportResult = m_rs.RenderStream("/" & reportrun.filepath & "/" & reportrun.filename, renderformat.Format, streamID, Nothing, Nothing, pvParameters, extension, mimeType)
+                ' Images are fetched through the client that rendered the document, the execution
+                ' client for version 2008, and saved under their stream ID in the images subfolder.
+                If Setting.load("RS_VERSION", 0, nmdbsrvname) = "2008" Then
+                    renderReportResult = m_rs2008.RenderStream(renderformat.Format, streamID, Nothing, extension, mimeType)
+                Else
+                    renderReportResult = m_rs.RenderStream("/" & reportrun.filepath & "/" & reportrun.filename, renderformat.Format, streamID, Nothing, Nothing, pvParameters, extension, mimeType)
+                End If
                 Dim strOutputDirImages = strOutputBaseDir & "\documents\" & renderformat.Format & "\" & reportrun.add2filepath & "\images\"
                 System.IO.Directory.CreateDirectory(strOutputDirImages)
-                Dim fstr As FileStream = System.IO.File.OpenWrite(strOutputDirImages & streamID)
-                fstr.Write(renderReportResult, 0, renderReportResult.Length)
-                fstr.Close()
+                Using fstr As FileStream = System.IO.File.Create(strOutputDirImages & streamID)
+                    fstr.Write(renderReportResult, 0, renderReportResult.Length)
+                End Using
             Next
             m_logfile.debugLog("Function writeRenderFile finished", , LOG_CAT, "NMRCReport.RenderReport.writeRenderFile")
             Return True
@@ -444,14 +447,20 @@ Public Class RenderReport
             m_logfile.errorLog("Error while generating Report (" & FullFileName & ") " & ex.Message.ToString, LOG_CAT, "NMRCReport.RenderReport.writeRenderFile")
             Logging &= "<font color=""red""><li>Error: " & ex.Message.ToString & "</li></font> "
             Return False
+        Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
     End Function
 
     Function getReports(ByVal strUrlReports As String) As ReportServiceItem()
         Dim aryCatalogItem() As RSService.CatalogItem
-        ' The Url is reset using settings loaded without a server name.
-        m_rs.Url = urlService()
+        ' The Url is the one given, or else the one the settings of this server name give.
+        If strUrlReports <> "" Then
+            m_rs.Url = strUrlReports
+        Else
+            m_rs.Url = urlService(m_nmdbsrvname)
+        End If
         aryCatalogItem = m_rs.ListChildren("/", True)
         Dim i As Integer = 0
         Dim ReportServiceItems As ReportServiceItem()

@@ -47,8 +47,8 @@ Public Class ReportService
   Public Function isURLvalid() As Boolean
     Try
       Dim myrender As New NMRCReport.RenderReport
-      ' Reads my_url_service, which only the url_service setter fills.
-      myrender.getReports(my_url_service)
+      ' The service endpoint of this instance's url.
+      myrender.getReports(url_service)
       Return True
     Catch ex As Exception
       Return False

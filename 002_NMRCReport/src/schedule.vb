@@ -73,10 +73,10 @@ Public Class Schedule
                 Next
 
                 ' Rendering starts only after every due run has been copied and advanced. A failed
-                ' render clears that run's flag.
+                ' data preparation or render clears that run's flag.
                 For i = 0 To UBound(lReportrunrefs)
-                    If lCalcTimeSuccess(i) AndAlso prepareData(lReportrunrefs(i)) Then
-                        lCalcTimeSuccess(i) = renderReport(lReportrunrefs(i))
+                    If lCalcTimeSuccess(i) Then
+                        lCalcTimeSuccess(i) = prepareData(lReportrunrefs(i)) AndAlso renderReport(lReportrunrefs(i))
                     End If
                 Next
 
@@ -138,7 +138,8 @@ Public Class Schedule
             Dim value As Object
             If lDueReportruns.size() > 0 Then
                 For Each value In lDueReportruns
-                    Call updateScheduledReportrun(value(P_ID))
+                    ' A date that can't advance would keep the run due for ever.
+                    If Not updateScheduledReportrun(value(P_ID)) Then Return False
                 Next
                 Return maintainScheduleDate(reportrunref)
             Else
@@ -287,39 +288,39 @@ Public Class Schedule
 
     ''' <summary>
     ''' Steps: 1 day, 2 week, 3 month, 4 three months, 5 one hundred years, 6 year, 7 six months.
-    ''' Other types leave the date unchanged. Always returns True, whatever update returns.
+    ''' Other types leave the date unchanged and give False; otherwise the update's result.
     ''' </summary>
     Private Function updateScheduledReportrun(ByVal reportrunref As Long) As Boolean
         Dim lReportrun As ReportRun = New ReportRun(reportrunref, "")
         If lReportrun.scheduleType = 1 Then
             lReportrun.scheduleDate = DateAdd(DateInterval.Day, 1, lReportrun.scheduleDate)
-            Call lReportrun.update("")
+            Return lReportrun.update("")
         End If
         If lReportrun.scheduleType = 2 Then
             lReportrun.scheduleDate = DateAdd(DateInterval.Day, 7, lReportrun.scheduleDate)
-            Call lReportrun.update("")
+            Return lReportrun.update("")
         End If
         If lReportrun.scheduleType = 3 Then
             lReportrun.scheduleDate = DateAdd(DateInterval.Month, 1, lReportrun.scheduleDate)
-            Call lReportrun.update("")
+            Return lReportrun.update("")
         End If
         If lReportrun.scheduleType = 4 Then
             lReportrun.scheduleDate = DateAdd(DateInterval.Month, 3, lReportrun.scheduleDate)
-            Call lReportrun.update("")
+            Return lReportrun.update("")
         End If
         If lReportrun.scheduleType = 5 Then
             lReportrun.scheduleDate = DateAdd(DateInterval.Year, 100, lReportrun.scheduleDate)
-            Call lReportrun.update("")
+            Return lReportrun.update("")
         End If
         If lReportrun.scheduleType = 6 Then
             lReportrun.scheduleDate = DateAdd(DateInterval.Year, 1, lReportrun.scheduleDate)
-            Call lReportrun.update("")
+            Return lReportrun.update("")
         End If
         If lReportrun.scheduleType = 7 Then
             lReportrun.scheduleDate = DateAdd(DateInterval.Month, 6, lReportrun.scheduleDate)
-            Call lReportrun.update("")
+            Return lReportrun.update("")
         End If
-        Return True
+        Return False
     End Function
 
 

@@ -51,15 +51,30 @@ Public Class RenderReportTests
     End Sub
 
     <Fact>
+    Public Sub AFailedFormatFailsTheRunThoughALaterOneSucceeds()
+        Dim run = InsertRun(StoreReport())
+        ReportRunPar.insert("RS_RENDERFORMATS", StoreFormat("WORD", ".doc") & " " & StoreFormat("PDF", ".pdf"), run.id)
+        ReportRunPar.insert("reportfilename", "cpu", run.id)
+
+        Dim renderer As New RenderReport
+        Assert.False(renderer.doit(run.id))
+
+        Assert.Contains("'WORD' is not supported", renderer.Logging)
+        Assert.Equal({"/documents/PDF/cpu.pdf"}, Documents())
+        Assert.Equal(ReportRun.STATE_PREPARE_DATA, New ReportRun(run.id).state)
+    End Sub
+
+    <Fact>
     Public Sub Version2008RendersThroughTheExecutionClient()
         NMRCBase.Setting.Save("RS_VERSION", "2008")
         Dim run = InsertRun(StoreReport())
-        ReportRunPar.insert("RS_RENDERFORMATS", CStr(StoreFormat("PDF", ".pdf")), run.id)
+        ReportRunPar.insert("RS_RENDERFORMATS", StoreFormat("PDF", ".pdf") & " " & StoreFormat("HTML4.0", ".htm"), run.id)
 
         Assert.True(New RenderReport().doit(run.id))
 
-        Dim document = Assert.Single(Directory.GetFiles(InstallDir, "*.pdf", SearchOption.AllDirectories))
+        Dim document = Directory.GetFiles(InstallDir, "*.pdf", SearchOption.AllDirectories).Single()
         Assert.Contains("reportrunref=" & run.id, File.ReadAllText(document))
+        Assert.Equal({1, 2, 3}, File.ReadAllBytes(Directory.GetFiles(InstallDir, "logo", SearchOption.AllDirectories).Single()))
     End Sub
 
     <Fact>
@@ -118,8 +133,11 @@ Public Class RenderReportTests
 
     <Fact>
     Public Sub IsURLvalidTellsWhetherTheServerCanBeReached()
+        Dim nowhere = New Uri(Path.Combine(Folder, "nowhere")).AbsoluteUri
         Assert.True(New ReportService().isURLvalid())
-        NMRCBase.Setting.Save("RS_SERVER", New Uri(Path.Combine(Folder, "nowhere")).AbsoluteUri)
+        Assert.False(New ReportService(nowhere).isURLvalid())
+        NMRCBase.Setting.Save("RS_SERVER", nowhere)
         Assert.False(New ReportService().isURLvalid())
+        Assert.True(New ReportService(New Uri(ServerFolder).AbsoluteUri).isURLvalid())
     End Sub
 End Class

@@ -8,8 +8,8 @@ Public Class ScheduleTests
     Private ReadOnly Due As Date = Today.AddDays(-((Weekday(Today) - Weekday(#12/9/2026#) + 6) Mod 7) - 1).AddHours(6)
 
     ''' <summary>A scheduled run, due at Due and advanced monthly, as the reporting console leaves it.</summary>
-    Private Function DueRun(ByVal reportref As Integer, ByVal interval As String) As Integer
-        Dim run As New ReportRun With {.reportref = reportref, .interval = interval, .scheduled = 1, .scheduleType = 3,
+    Private Function DueRun(ByVal reportref As Integer, ByVal interval As String, Optional ByVal scheduleType As Integer = 3) As Integer
+        Dim run As New ReportRun With {.reportref = reportref, .interval = interval, .scheduled = 1, .scheduleType = scheduleType,
             .scheduleDate = Due, .starttime = #1/1/2026 6:30:00 AM#, .endtime = #1/2/2026 7:00:00 AM#}
         run.insert()
         run.changeState(ReportRun.STATE_ERROR)
@@ -48,6 +48,18 @@ Public Class ScheduleTests
         Assert.Equal(ReportRun.STATE_ERROR, original.state)
         Assert.Equal(Schedulerun.READY, New Schedulerun().state)
         Assert.False(New Schedule().doit())
+    End Sub
+
+    <Fact>
+    Public Sub ARunWhoseScheduleDateCannotAdvanceFailsWithoutRendering()
+        NMRCBase.Setting.Save("RS_RENDERFORMAT_SCHEDULE", CStr(StoreFormat("PDF", ".pdf")))
+        Dim stuck = DueRun(StoreReport(), "month", 9)
+
+        Assert.False(New Schedule().doit())
+
+        Assert.Equal(Due, New ReportRun(stuck).scheduleDate)
+        Assert.Equal(Schedulerun.ERROROCCURRED, New Schedulerun().state)
+        Assert.Empty(IO.Directory.GetFiles(InstallDir, "*.pdf", IO.SearchOption.AllDirectories))
     End Sub
 
     <Fact>
