@@ -138,8 +138,8 @@ Public Class MatrixTable
             ' A single non-numeric entry makes the whole list text. Every non-empty part is then
             ' quoted with single quotes doubled, and empty parts are dropped. Example: "a,,b'c"
             ' gives "'a', 'b''c'". An empty value is not numeric, so it ends here as an empty
-            ' result.
-            If allNumeric = False Then
+            ' result, except for the dispDeletedNodes flag.
+            If allNumeric = False And filter.filtername <> "dispDeletedNodes" Then
                 For idx = 0 To UBound(parts)
                     If filtervalue = "" Then
                         If parts(idx) <> "" Then
@@ -154,8 +154,8 @@ Public Class MatrixTable
                     End If
                 Next
             Else
-                ' dispDeletedNodes is a flag. "1" widens the list to 0,1 and any other numeric
-                ' value gives 0, so the condition built in SQLFilters is never empty for it.
+                ' dispDeletedNodes is a flag. "1" widens the list to 0,1 and any other value gives
+                ' 0, so the condition built in SQLFilters is never empty for it.
                 If filter.filtername = "dispDeletedNodes" Then
                     If filter.filtervalue = "1" Then
                         filtervalue = "0,1"
@@ -330,10 +330,10 @@ Public Class MatrixTable
         Dim columns As String = ReportRunPar.load("matrixtablecolumns", reportrunref, nmdbsrvname, "")
         Dim columnPart As Object
         columnPart = Split(columns, ",")
-        ' colNo is 1-based. The aggregate type string is converted to Long on return, and a colNo
-        ' past the end gives 0.
+        ' colNo is 1-based. The aggregate type string is converted to Long on return, an empty one
+        ' and a colNo past the end give 0.
         If UBound(columnPart) >= colNo - 1 Then
-            getColAggtype = getAggType(columnPart(colNo - 1), nmdbsrvname)
+            getColAggtype = Val(getAggType(columnPart(colNo - 1), nmdbsrvname))
         Else
             getColAggtype = 0
         End If
@@ -521,6 +521,7 @@ Public Class MatrixTable
         Dim idx As Long
         Dim filterparts As Object
         Dim filtervalue As String
+        Dim filter As Filters
         Dim SQLFiltersx As String
 
         ' Any failure drops every filter condition and returns an empty string, and nothing is
@@ -532,24 +533,26 @@ Public Class MatrixTable
                     ' Each filter id is read from ErmDimensionRatio up to three times: once for
                     ' name and type, again for the dispDeletedNodes test, and once for the column
                     ' expression.
-                    filtervalue = convertFilterValue(getFilterValue(getFilterName(filterparts(idx), nmdbsrvname), reportRunRef, nmdbsrvname))
+                    filter = getFilterValue(getFilterName(filterparts(idx), nmdbsrvname), reportRunRef, nmdbsrvname)
+                    filtervalue = convertFilterValue(filter)
                     If getFilterName(filterparts(idx), nmdbsrvname).filtername = "dispDeletedNodes" Then
                         SQLFiltersx = getColFilter(filterparts(idx), nmdbsrvname) & " in (" & filtervalue & ")"
                     Else
-                        ' For ordinary filters, "*", "0" and an empty value mean no restriction
-                        ' and add no condition, but dispDeletedNodes always adds one. Because the
-                        ' test is on SQLFiltersx rather than idx, a skipped filter lets the next
-                        ' one start the list without a leading AND.
-                        If filtervalue <> "*" And filtervalue <> "0" And filtervalue <> "" Then
+                        ' For ordinary filters, "*", "0" and an empty value, as the run parameter
+                        ' holds them, mean no restriction and add no condition, but dispDeletedNodes
+                        ' always adds one. Because the test is on SQLFiltersx rather than idx, a
+                        ' skipped filter lets the next one start the list without a leading AND.
+                        If filter.filtervalue <> "*" And filter.filtervalue <> "0" And filter.filtervalue <> "" Then
                             SQLFiltersx = getColFilter(filterparts(idx), nmdbsrvname) & " in (" & filtervalue & ")"
                         End If
                     End If
                 Else
-                    filtervalue = convertFilterValue(getFilterValue(getFilterName(filterparts(idx), nmdbsrvname), reportRunRef, nmdbsrvname))
+                    filter = getFilterValue(getFilterName(filterparts(idx), nmdbsrvname), reportRunRef, nmdbsrvname)
+                    filtervalue = convertFilterValue(filter)
                     If getFilterName(filterparts(idx), nmdbsrvname).filtername = "dispDeletedNodes" Then
                         SQLFiltersx = SQLFiltersx & " AND " & getColFilter(filterparts(idx), nmdbsrvname) & " in (" & filtervalue & ")"
                     Else
-                        If filtervalue <> "*" And filtervalue <> "0" And filtervalue <> "" Then
+                        If filter.filtervalue <> "*" And filter.filtervalue <> "0" And filter.filtervalue <> "" Then
                             SQLFiltersx = SQLFiltersx & " AND " & getColFilter(filterparts(idx), nmdbsrvname) & " in (" & filtervalue & ")"
                         End If
                     End If
@@ -716,9 +719,10 @@ Public Class MatrixTable
             cubeName = getCubeName(columns, nmdbsrvname)
 
             ' Rows become dimension1..n and columns field1..n, in that order, and the positional
-            ' ORDER BY below depends on rows staying first. The comma after the row list is always
-            ' written.
-            sqlx = "SELECT " & SQLColums(rows, 0, nmdbsrvname) & ","
+            ' ORDER BY below depends on rows staying first. The comma after the row list is written
+            ' only when there are rows.
+            sqlx = "SELECT " & SQLColums(rows, 0, nmdbsrvname)
+            If rows <> "" Then sqlx = sqlx & ","
 
             sqlx = sqlx & SQLColums(columns, 1, nmdbsrvname) & " "
 

@@ -176,6 +176,21 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub MatrixTableLeavesOutOpenFiltersAndTakesColumnsWithoutRows()
+        Dim column = Store(O_ERMDIMENSIONRATIO, ERM_P_COLUMN, "SUM(ErmSCCube.runtime)")
+        Dim companies = Store(O_ERMDIMENSIONRATIO, ERM_P_FILTERNAME, "companyref", ERM_P_COLFILTER, "ErmSCCube.companyref")
+        Dim references = Store(O_ERMDIMENSIONRATIO, ERM_P_PARNAME, "ticket", ERM_P_COLFILTER, "ErmSCCube.reference")
+        Dim deleted = Store(O_ERMDIMENSIONRATIO, ERM_P_FILTERNAME, "dispDeletedNodes", ERM_P_COLFILTER, "ErmSCCube.deleted")
+        Store(O_ERMDIMENSIONRATIOREPORT, ERM_P_DIMENSIONRATIOREF, column, ERM_P_PARENTUUID, New tgnmdblib.Uuid(Guid.Empty.ToString()))
+        Dim chosen = Run("matrixtablecolumns", CStr(column), "matrixtablefilters", companies & "," & references & "," & deleted, "companyref", "*", "ticket", "0")
+
+        Assert.Equal("SELECT SUM(ErmSCCube.runtime) as field1  FROM ErmSCCube  " &
+            "WHERE (ErmSCCube.starttime >= '2026-11-01 06:30:00' AND ErmSCCube.starttime <= '2026-12-01 07:00:00' )  AND ErmSCCube.deleted in (0)",
+            MatrixTable.getSQL(chosen))
+        Assert.Equal(0, MatrixTable.getColAggtype(chosen, 1))
+    End Sub
+
+    <Fact>
     Public Sub MatrixTableReportFilterNamesEveryChosenFilter()
         ReportRunPar.insert("companyref", "3, x,05", 50)
         ReportRunPar.insert("projectref", "0", 50)
