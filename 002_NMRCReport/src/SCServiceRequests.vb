@@ -551,7 +551,7 @@ Public Class SCServiceRequests
         If tasktyperefs <> "0" Then
             sSQL = sSQL & "AND scc.tasktyperef IN (" & tasktyperefs & ") "
         End If
-        sSQL = sSQL & "UNION SELECT 5 as orderby, scc.taskref, 0 as stateref, 'Avg. Runtime (hh:mm:ss)' AS statename, 0 as supporteruserref, 'NOT ASSIGNED' as supportername, case when scc.stateref IN (" & thisClosedStates & ") then scc.runtime else null end as pki, 0 as sortgraph " & _
+        sSQL = sSQL & "UNION SELECT 3 as orderby, scc.taskref, 0 as stateref, 'Avg. Runtime (hh:mm:ss)' AS statename, 0 as supporteruserref, 'NOT ASSIGNED' as supportername, case when scc.stateref IN (" & thisClosedStates & ") then scc.runtime else null end as pki, 0 as sortgraph " & _
         "FROM ErmSCCube scc " & _
         "RIGHT OUTER JOIN (SELECT ErmSCGroup.id AS supporteruserref, ErmSCGroup.name AS supportername, ErmSCState.id AS stateref, " & _
         "ErmSCState.defaultname AS statename, ErmSCState.sortorder FROM ErmSCState " & _
@@ -566,7 +566,22 @@ Public Class SCServiceRequests
         If tasktyperefs <> "0" Then
             sSQL = sSQL & "AND scc.tasktyperef IN (" & tasktyperefs & ") "
         End If
-        sSQL = sSQL & "UNION SELECT 4 as orderby, scc.taskref, 0 as stateref, 'Processing Time (hh:mm:ss)' AS statename, tmp.supporteruserref, tmp.supportername, seconds as pki, 0 as sortgraph " & _
+        sSQL = sSQL & "UNION SELECT 4 as orderby, scc.taskref, 0 as stateref, 'Avg. Runtime Workinghour (hh:mm:ss)' AS statename, 0 as supporteruserref, 'NOT ASSIGNED' as supportername, case when scc.stateref IN (" & thisClosedStates & ") then scc.runtimeworkinghour else null end as pki, 0 as sortgraph " & _
+        "FROM ErmSCCube scc " & _
+        "RIGHT OUTER JOIN (SELECT ErmSCGroup.id AS supporteruserref, ErmSCGroup.name AS supportername, ErmSCState.id AS stateref, " & _
+        "ErmSCState.defaultname AS statename, ErmSCState.sortorder FROM ErmSCState " & _
+        "CROSS JOIN ErmSCGroup WHERE ErmSCState.id IN (SELECT stateidref FROM ErmSCTasktypeState "
+        If tasktyperefs <> "0" Then
+            sSQL = sSQL & "WHERE tasktyperef IN (" & tasktyperefs & ") "
+        End If
+        sSQL = sSQL & ")) tmp " & _
+        "ON scc.stateref = tmp.stateref AND scc.groupref = tmp.supporteruserref AND scc.agentuserref = 0 " & _
+        "AND scc.starttime >= '" & STARTTIME & "' " & _
+        "AND scc.starttime < '" & ENDTIME & "' "
+        If tasktyperefs <> "0" Then
+            sSQL = sSQL & "AND scc.tasktyperef IN (" & tasktyperefs & ") "
+        End If
+        sSQL = sSQL & "UNION SELECT 5 as orderby, scc.taskref, 0 as stateref, 'Processing Time (hh:mm:ss)' AS statename, tmp.supporteruserref, tmp.supportername, seconds as pki, 0 as sortgraph " & _
         "FROM ErmSCCube scc " & _
         "RIGHT OUTER JOIN (SELECT ErmSCSupporterUserdata.userref AS supporteruserref, ErmSCSupporterUserdata.fullname AS supportername, ErmSCState.id AS stateref, " & _
         "ErmSCState.defaultname AS statename, ErmSCState.sortorder FROM ErmSCState CROSS JOIN ErmSCSupporterUserdata WHERE ErmSCState.id IN (SELECT stateidref FROM ErmSCTasktypeState "
@@ -580,7 +595,7 @@ Public Class SCServiceRequests
         If tasktyperefs <> "0" Then
             sSQL = sSQL & "AND scc.tasktyperef IN (" & tasktyperefs & ") "
         End If
-        sSQL = sSQL & "UNION SELECT 4 as orderby, scc.taskref, 0 as stateref, 'Processing Time (hh:mm:ss)' AS statename, 0 as supporteruserref, 'NOT ASSIGNED' as supportername, seconds as pki, 0 as sortgraph " & _
+        sSQL = sSQL & "UNION SELECT 5 as orderby, scc.taskref, 0 as stateref, 'Processing Time (hh:mm:ss)' AS statename, 0 as supporteruserref, 'NOT ASSIGNED' as supportername, seconds as pki, 0 as sortgraph " & _
         "FROM ErmSCCube scc " & _
         "RIGHT OUTER JOIN (SELECT ErmSCGroup.id AS supporteruserref, ErmSCGroup.name AS supportername, ErmSCState.id AS stateref, " & _
         "ErmSCState.defaultname AS statename, ErmSCState.sortorder FROM ErmSCState " & _

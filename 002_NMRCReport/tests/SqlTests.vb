@@ -58,6 +58,14 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub SupporterDatasetGivesEachMeasureItsOwnSlotForAssignedAndUnassignedTickets()
+        Dim blocks = Text.RegularExpressions.Regex.Matches(SCServiceRequests.getDataSetSupporterSQL(Run()), "SELECT (\d) as orderby, scc.taskref, 0 as stateref, '([^']*)' AS statename, (tmp|0 as)")
+        Dim slots = blocks.Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value & " " & m.Groups(2).Value & " " & m.Groups(3).Value)
+        Assert.Equal({"1 Total Logged 0 as", "1 Total Logged tmp", "3 Avg. Runtime (hh:mm:ss) 0 as", "3 Avg. Runtime (hh:mm:ss) tmp",
+            "4 Avg. Runtime Workinghour (hh:mm:ss) 0 as", "4 Avg. Runtime Workinghour (hh:mm:ss) tmp", "5 Processing Time (hh:mm:ss) 0 as", "5 Processing Time (hh:mm:ss) tmp"}, slots.OrderBy(Function(x) x, StringComparer.Ordinal))
+    End Sub
+
+    <Fact>
     Public Sub FieldsSqlListsTheGroupingsSwitchedOn()
         For Each flag In {"hd_displaycompany=1", "hd_displaycategory=0", "hd_displayproject=1", "it's=1"}
             ReportRunPar.insert(flag.Split("="c)(0), flag.Split("="c)(1), 7)
