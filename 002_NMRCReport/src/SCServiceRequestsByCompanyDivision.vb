@@ -61,11 +61,12 @@ Public Class SCServiceRequestsByCompanyDivision
             "WHERE scc.starttime >= '" & starttime & "' " & _
             "AND scc.starttime < '" & endtime & "' "
 
-        ' A value of "0" means no filter. Any other value is treated as a list of ids.
-        If companyref <> "0" Then
+        ' A value of "0", or one that holds no id, means no filter. Any other value is treated as
+        ' a list of ids.
+        If companyref <> "0" And sanitizeIdList(companyref).Trim(" "c, ","c) <> "" Then
             mySQL = mySQL & "AND scc.companyref IN (" & sanitizeIdList(companyref) & ") "
         End If
-        If tasktyperef <> "0" Then
+        If tasktyperef <> "0" And sanitizeIdList(tasktyperef).Trim(" "c, ","c) <> "" Then
             mySQL = mySQL & "AND scc.tasktyperef IN (" & sanitizeIdList(tasktyperef) & ") "
         End If
 
@@ -116,10 +117,10 @@ Public Class SCServiceRequestsByCompanyDivision
             "AND scc.starttime < '" & endtime & "' "
 
         ' The company filter still decides which rows go into the 'ALL' totals.
-        If companyref <> "0" Then
+        If companyref <> "0" And sanitizeIdList(companyref).Trim(" "c, ","c) <> "" Then
             mySQL = mySQL & "AND scc.companyref IN (" & sanitizeIdList(companyref) & ") "
         End If
-        If tasktyperef <> "0" Then
+        If tasktyperef <> "0" And sanitizeIdList(tasktyperef).Trim(" "c, ","c) <> "" Then
             mySQL = mySQL & "AND scc.tasktyperef IN (" & sanitizeIdList(tasktyperef) & ") "
         End If
         mySQL = mySQL & "GROUP BY scc.categoryref, ErmSCCategory.name, scc.priorityref, ErmSCPriority.name, ErmSCPriority.sortorder order by ErmSCCategory.name, ErmSCPriority.sortorder "

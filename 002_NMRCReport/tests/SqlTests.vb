@@ -93,6 +93,10 @@ Public Class SqlTests
         AssertHas(SCServiceRequestsByCompanyDivision.getSQLAll(filtered), "'ALL' as sqlcompanyname", "scc.companyref IN (1, 2) GROUP BY scc.categoryref", "IN (5, 6)")
         Assert.DoesNotContain("tasktyperef IN", SCServiceRequestsByCompanyDivision.getSQLAll(filtered))
         Assert.DoesNotContain("companyref IN", SCServiceRequestsByCompanyDivision.getSQL(Run()))
+        Dim unset = Run("companyref", "", "tasktyperef", "none")
+        For Each query In {SCServiceRequestsByCompanyDivision.getSQL(unset), SCServiceRequestsByCompanyDivision.getSQLAll(unset)}
+            Assert.DoesNotContain("IN ()", query)
+        Next
     End Sub
 
     <Fact>
