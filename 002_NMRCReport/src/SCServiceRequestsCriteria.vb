@@ -25,13 +25,13 @@ Public Class SCServiceRequestsCriteria
     ''' display value followed by a comma, so two hits give "A,B,". Returns "*" when nothing is
     ''' found.
     ''' </summary>
-    Private Shared Function displayVector(ByVal objID, ByVal idlist, ByVal displayPropID) As String
+    Private Shared Function displayVector(ByVal objID, ByVal idlist, ByVal displayPropID, Optional ByVal nmdbsrvname = "") As String
         Dim aSplit
         Dim oFilter
         Dim oCnd, x, oBrowse, oEnum
         Dim idVector()
         Dim returnstr
-        Dim nmdbsrv As nmdbsrv = New nmdbsrv("")
+        Dim nmdbsrv As nmdbsrv = New nmdbsrv(nmdbsrvname)
 
         oFilter = CreateObject("tGNMDB.GetFilter")
         oFilter.objecttype = CInt(objID)
@@ -116,7 +116,7 @@ Public Class SCServiceRequestsCriteria
         If variable_string = "0" Then
             str = "*"
         Else
-            Return displayVector(tableName2ObjectId(tablename), variable_string, tableName2DispPropId(tablename))
+            Return displayVector(tableName2ObjectId(tablename), variable_string, tableName2DispPropId(tablename), nmdbsrvname)
         End If
         getCriteria = str
     End Function

@@ -75,19 +75,17 @@ Public Class SCWorkingtime
                & "sup.fullname as supportername, " _
                & "sccd.taskref "
         ' counter is id - minid, where minid is one below the smallest id among this run's
-        ' ErmSCSupporterRequestCount rows sharing a request count and group. The join then pairs
-        ' rows by group only. With ids 101, 102, 103 and minimum 101, minid is 100 and the
-        ' counters are 1, 2, 3.
+        ' ErmSCSupporterRequestCount rows of the same group. The join pairs rows by group. With
+        ' ids 101, 102, 103 and minimum 101, minid is 100 and the counters are 1, 2, 3.
         strSQL = strSQL _
                & "FROM (SELECT	tt.groupbyref, " _
                & "tt.supporterref, " _
                & "id - minid as diff " _
                & "FROM (SELECT	min(id)-1 as minid, " _
-               & "groupbyref, " _
-               & "requestcount " _
+               & "groupbyref " _
                & "FROM ErmSCSupporterRequestCount " _
                & "WHERE reportrunref = " & reportrunref & " " _
-               & "GROUP BY requestcount, groupbyref ) t, " _
+               & "GROUP BY groupbyref ) t, " _
                & "ErmSCSupporterRequestCount tt " _
                & "WHERE t.groupbyref = tt.groupbyref " _
                & "AND tt.reportrunref = " & reportrunref & " " _
@@ -412,7 +410,7 @@ Public Class SCWorkingtime
                & "select TOP " & displaytopsupporter & " sccd." & getRefName(reportrunref, nmdbsrvname) & ", " _
                & "sum(sccd.seconds) as supporterworkingtime " _
                & "from ErmSCCubeDetail sccd " _
-               & "inner join " & getTableName(reportrunref, nmdbsrvname) & " sup on sccd." & getRefName(reportrunref, nmdbsrvname) & " = sup.id " _
+               & "left outer join " & getTableName(reportrunref, nmdbsrvname) & " sup on sccd." & getRefName(reportrunref, nmdbsrvname) & " = sup.id " _
                & "where sccd.starttime >= '" & strstartdate & "' " _
                & "and sccd.starttime < '" & strenddate & "' " _
                & "and sccd." & getRefName(reportrunref, nmdbsrvname) & " <> 0 "

@@ -141,7 +141,8 @@ Public Class SqlTests
             AssertHas(query, "'2026-11-01 06:30:00'", "'2026-12-01 07:00:00'", "usercompanyref IN (12,7)")
             Assert.DoesNotContain("projectref IN", query)
         Next
-        AssertHas(SCWorkingtime.getSQL(filtered), "SELECT 'Company' as name", "INNER JOIN ErmSCCompany co ON co.id = sccd.usercompanyref", "counter <= 3 ")
+        AssertHas(SCWorkingtime.getSQL(filtered), "SELECT 'Company' as name", "INNER JOIN ErmSCCompany co ON co.id = sccd.usercompanyref", "counter <= 3 ",
+            "(SELECT	min(id)-1 as minid, groupbyref FROM ErmSCSupporterRequestCount WHERE reportrunref = " & filtered & " GROUP BY groupbyref ) t")
         Assert.Throws(Of FormatException)(Function() SCWorkingtime.getSQL(Run("projectref", "1,,2")))
     End Sub
 
