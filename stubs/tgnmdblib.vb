@@ -246,9 +246,9 @@ Namespace tgnmdblib
             End Get
         End Property
 
-        ''' <summary>Stores a copy, so the caller may reuse obj.</summary>
+        ''' <summary>Holds obj itself, as a collection does: a later change to obj shows in the vector.</summary>
         Public Sub push_back(ByVal obj As [Object])
-            m_items.Add(obj.Clone())
+            m_items.Add(obj)
         End Sub
 
         Public Sub sort_objects(ByVal prop As Integer, ByVal descending As Boolean)

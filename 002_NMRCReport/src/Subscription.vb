@@ -266,7 +266,7 @@ Public Class Subscription
             ' Subject
             Dim psubject As New RSService.ParameterValue
             psubject.Name = "Subject"
-            Dim r As New ReportRun(reportrunref, "")
+            Dim r As New ReportRun(reportrunref, nmdbsrvname)
             psubject.Value = r.replaceReportVariables(Setting.load("RS_SUBSCRIPTION_EMAIL_SUBJECT", 0, nmdbsrvname), False)
             settings.ParameterValues(5) = psubject
 
@@ -393,7 +393,7 @@ Public Class Subscription
             ' Subject
             Dim psubject As New RS2008.ParameterValue
             psubject.Name = "Subject"
-            Dim r As New ReportRun(reportrunref, "")
+            Dim r As New ReportRun(reportrunref, nmdbsrvname)
             psubject.Value = r.replaceReportVariables(Setting.load("RS_SUBSCRIPTION_EMAIL_SUBJECT", 0, nmdbsrvname), False)
             settings.ParameterValues(5) = psubject
 
@@ -500,6 +500,8 @@ Public Class Subscription
             'Set subscribers
 
             For Each subdata In subscriberset
+                ' The vector holds each object itself, so every row needs its own.
+                r = New tgnmdblib.Object
                 r.ObjectType = O_ERMREPORTRUNSUBSCRIBERRENDERFORMAT
                 r.Item(ERM_P_REPORTRUNREF) = CInt(reportrunreftarget)
                 r.Item(ERM_P_SUBSCRIBERREF) = subdata(ERM_P_SUBSCRIBERREF)
