@@ -382,9 +382,8 @@ Public Class DRAVOFENCustomReports
             sqlstr = sqlstr & " AND c.projectref IN (" & projectrefs & ") "
         End If
         If (categoryrefs <> "0") Then
-            ' The category filter here uses c.categoryref, while the other reports filter on
-            ' c.solutioncategoryref.
-            sqlstr = sqlstr & " AND c.categoryref IN (" & categoryrefs & ") "
+            ' The same category column that is joined and shown, as in the other reports.
+            sqlstr = sqlstr & " AND c.solutioncategoryref IN (" & categoryrefs & ") "
         End If
 
         nmrclog.debugLog(sqlstr, 0, "DRAVOFENCustomReport", "DRAVOFENCustomReport.getSQLOverdueTickets()")

@@ -304,7 +304,7 @@ Public Class PrepareData
                     "UNION SELECT 3,'Support Level 3', 3 " & _
                     "UNION SELECT 4,'Support Level 4', 4 " & _
                     "UNION SELECT 5,'Support Level 5', 5 " & _
-                    "SET IDENTITY_INSERT SlaGrouptype OFF " & _
+                    "SET IDENTITY_INSERT ErmSCSupportLevel OFF " & _
                     "END"
             ' The support level name and lvl carry the same number as the id, 1 to 5.
             sla_prepare.execute(query)

@@ -61,6 +61,9 @@ Public Class RenderReportRun
                 lFormatProp = ERM_P_RENDIMAGE
             Case "MHTML"
                 lFormatProp = ERM_P_RENDMHTML
+            Case Else
+                ' A format without a flag of its own can't be recorded.
+                Return False
         End Select
 
         ' exists also returns False when the lookup throws, so a failed lookup leads to the insert

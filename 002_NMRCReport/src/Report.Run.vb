@@ -377,6 +377,7 @@ Public Class ReportRun : Inherits Report
             l_filenameOut = Replace(name & "_" & utc(m_starttime) & "_" & utc(m_endtime) & "_" & m_id, " ", "_")
         End If
         m_filenameout = replaceReportVariables(l_filenameOut, True)
+        Return m_filenameout
     End Function
 
     Public Property filenameout() As String
@@ -751,7 +752,8 @@ Public Class ReportRun : Inherits Report
     ''' </summary>
     Public Shared Function getName(ByVal reportrunref As Long, Optional ByVal nmdbsrvname As String = "") As String
         Try
-            Dim ReportRun As New ReportRun(reportrunref, nmdbsrvname)
+            Dim ReportRun As New ReportRun
+            If Not ReportRun.load(reportrunref, nmdbsrvname) Then Return "An error occurred!"
             Return ReportRun.name
         Catch ex As Exception
             Dim LogFile As New NMRCBase.LogFile
@@ -762,7 +764,8 @@ Public Class ReportRun : Inherits Report
 
     Public Shared Function getDescription(ByVal reportrunref As Long, Optional ByVal nmdbsrvname As String = "") As String
         Try
-            Dim ReportRun As New ReportRun(reportrunref, nmdbsrvname)
+            Dim ReportRun As New ReportRun
+            If Not ReportRun.load(reportrunref, nmdbsrvname) Then Return "An error occurred!"
 
             Return ReportRun.description
 

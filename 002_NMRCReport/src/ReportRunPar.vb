@@ -64,12 +64,12 @@ Public Class ReportRunPar
 
 
   ''' <summary>
-  ''' Returns -1 for a missing parameter (CInt of "" throws) and for non-numeric text, which a
+  ''' Returns -1 for a missing parameter (CLng of "" throws) and for non-numeric text, which a
   ''' stored -1 cannot be told apart from.
   ''' </summary>
   Public Shared Function loadLong(ByVal parname As String, ByVal reportrunref As Long, Optional ByVal nmdbsrvname As String = "") As Long
     Try
-      Return CInt(ReportRunPar.load(parname, reportrunref, nmdbsrvname))
+      Return CLng(ReportRunPar.load(parname, reportrunref, nmdbsrvname))
     Catch ex As Exception
       Dim mylog As New NMRCBase.LogFile()
       mylog.errorLog(ex.ToString & "Error while converting Reportrun Parameter: """ & parname & """ into a long value!", LOG_CAT, "ReportRunPar.load")
