@@ -206,7 +206,7 @@ Public Class RenderReport
                 End If
             Next
             'Set state to New(0) 
-            If successsavingreportrun Then reportrun.changeState(0, m_nmdbsrvname)
+            If successsavingreportrun Then reportrun.changeState(reportrun.STATE_READY, m_nmdbsrvname)
 
             m_logfile.debugLog("Function doit() finished with reportrunref " & reportrunref.ToString, , LOG_CAT, "NMRCReport.RenderReport.DoIt")
 

@@ -114,7 +114,7 @@ Public Class ReportRun : Inherits Report
 
 #Region "States"
     ''' <summary>
-    ''' Insert always stores status 1, the value of STATE_PREPARE_DATA, whatever m_state holds.
+    ''' Insert always stores STATE_PREPARE_DATA, whatever m_state holds.
     ''' The reload inside insert then reads that value back into m_state.
     ''' </summary>
     Public Const STATE_ERROR As Long = -1
@@ -451,8 +451,7 @@ Public Class ReportRun : Inherits Report
 
             l_cndFilter = New tgnmdblib.CndFilterClass
 
-            ' Column 1 is the same key as P_ID; the filter selects the run by its id.
-            l_cndFilter(1).eq(CInt(reportrunref))
+            l_cndFilter(P_ID).eq(CInt(reportrunref))
 
             l_NMDBSrv = New NMRCBase.NMDBSrv(nmdbsrvname)
             vector = l_NMDBSrv.srv.get(l_getFilter, l_cndFilter)
@@ -583,7 +582,7 @@ Public Class ReportRun : Inherits Report
             th_rsp(ERM_P_REPORTREF) = CInt(m_reportref)
             th_rsp(P_START) = m_starttime
             th_rsp(P_END) = m_endtime
-            th_rsp(P_STATUS) = 1
+            th_rsp(P_STATUS) = CInt(STATE_PREPARE_DATA)
             th_rsp(P_INTERVAL) = m_interval
             th_rsp(ERM_P_ROIPATH) = ""
             th_rsp(ERM_P_SCHEDULED) = CInt(m_scheduled)
@@ -610,8 +609,8 @@ Public Class ReportRun : Inherits Report
             l_NMDBSrv = New NMRCBase.NMDBSrv(nmdbsrvname)
             l_NMDBSrv.srv.create(th_rsp)
 
-            ' The new id is read from column 1 (P_ID) of the object after create.
-            l_id = th_rsp(1)
+            ' The new id is read from the object after create.
+            l_id = th_rsp(P_ID)
 
             ' Reload replaces every field with the stored values, including the new id that
             ' update uses as its key.
@@ -816,7 +815,7 @@ Public Class ReportRun : Inherits Report
             l_cndFilter2(ERM_P_SELECTGROUP).eq("SYS_TIMEZONE")
             l_cndFilter2(ERM_P_OPTIONVALUE).match(CStr(offset))
 
-            l_getFilter2.join(P_1, ERM_P_TDESCRIPTIONREF, O_ERMTDESCRIPTION, 1, l_cndFilter3, 0)
+            l_getFilter2.join(P_1, ERM_P_TDESCRIPTIONREF, O_ERMTDESCRIPTION, P_ID, l_cndFilter3, 0)
 
             vector = l_NMDBSrv.srv.get(l_getFilter2, l_cndFilter2)
 

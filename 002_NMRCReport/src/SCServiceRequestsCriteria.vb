@@ -45,7 +45,7 @@ Public Class SCServiceRequestsCriteria
         For x = LBound(aSplit) To UBound(aSplit)
             idVector(x) = aSplit(x)
         Next
-        oCnd(1).eq(idVector)
+        oCnd(P_ID).eq(idVector)
 
         oBrowse = nmdbsrv.srv.get(oFilter, oCnd)
         oBrowse.sort_objects(CInt(displayPropID), False)
