@@ -25,9 +25,6 @@ Namespace NMRCReport.RSService
         Public Property LastExecutedSpecified As Boolean
     End Class
 
-    Public Class Schedule
-    End Class
-
     Public Class ScheduleDefinition
         Public Property StartDateTime As Date
         Public Property EndDate As Date

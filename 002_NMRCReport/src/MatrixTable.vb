@@ -188,8 +188,6 @@ Public Class MatrixTable
     ''' <param name="reportRunRef">Reportrun, used for parameterfilters</param>
     ''' <param name="nmdbsrvname">Servername</param>
     Shared Function getFilterValue(ByRef filter As Filters, ByVal reportRunRef As Long, Optional ByVal nmdbsrvname As String = "") As Filters
-        Dim runPar As New ReportRunPar
-
         ' filter is passed ByRef, so the caller's object receives the value as well. The value is
         ' looked up by filtername in the run parameters, with an empty default.
         filter.filtervalue = ReportRunPar.load(filter.filtername, reportRunRef, nmdbsrvname, "")

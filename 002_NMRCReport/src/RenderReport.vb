@@ -31,8 +31,7 @@ Public Class RenderReport
             m_rs.Url = urlService(m_nmdbsrvname)
             m_rs2008.Url = urlService(m_nmdbsrvname)
 
-            Dim networkCredentialRS As New System.Net.NetworkCredential
-            networkCredentialRS = getRSCredential(m_nmdbsrvname)
+            Dim networkCredentialRS As System.Net.NetworkCredential = getRSCredential(m_nmdbsrvname)
 
             ' With no RS_USER configured, the process's default credentials are used instead of a
             ' stored account.
@@ -73,8 +72,6 @@ Public Class RenderReport
                 ' The older interface is checked only by listing the catalog root, not by opening
                 ' the named report.
                 m_rs.ListChildren("/", True)
-                Dim reportsoapversion
-                reportsoapversion = m_rs.SoapVersion.ToString
                 strback &= "<li>Report loaded successfully</li>"
                 strback &= "<li>Execute Report with reportrunref " & reportRun.id & "</li>"
             End If
@@ -223,12 +220,6 @@ Public Class RenderReport
 
     End Function
 
-    Private Sub mock(dir As String, filename As String)
-        System.IO.Directory.CreateDirectory(dir)
-        Dim fs As New IO.FileStream(filename, IO.FileMode.OpenOrCreate)
-        Dim w As New IO.BinaryWriter(fs)
-    End Sub
-
     ' This function calculates the File name for the Dynamic Performance Reports
     Public Shared Function getDynamicPerformanceFilename(reportrun As ReportRun, nmdbsrvname As String)
 
@@ -236,7 +227,6 @@ Public Class RenderReport
         ' theGuard! Demo Report automatic selecion
         ' checkDynamicPerformance Function
         Dim reportrunref As Long = reportrun.id
-        Dim oReportRunPar As New ReportRunPar
         Dim oregistry As New NMRCBase.Registry
         Dim logfile As New NMRCBase.LogFile
         Dim [variant] As String = ""
@@ -322,7 +312,6 @@ Public Class RenderReport
         Dim FullFileName As String
         Dim mimeType As String
         Dim warnings As RSService.Warning()
-        Dim tmp_warnings As RS2008Service.Warning()
         Dim tmp_warnings2008() As RS2008Service.Warning
         Dim streamIDs() As String
         Dim bw As BinaryWriter
@@ -352,23 +341,19 @@ Public Class RenderReport
             ' einem Server http://<servername>/ReportSever/ReportService.asmx zu erreichen sind
             If Setting.load("RS_VERSION", 0, nmdbsrvname) = "2008" Then
                 m_logfile.debugLog("Call ReportingServices render function", , LOG_CAT, "NMRCReport.RenderReport.writeRenderFile")
-                Dim e2008 As New RS2008Service.ExecutionInfo
                 Dim header2008 As New RS2008Service.ExecutionHeader
                 ' Set the execution header before LoadReport. It carries the execution started
                 ' there to SetExecutionParameters and Render, so these three calls must stay in
                 ' this order on the same client.
                 m_rs2008.ExecutionHeaderValue = header2008
-                e2008 = m_rs2008.LoadReport("/" & reportrun.filepath & "/" & reportrun.filename, Nothing)
+                m_rs2008.LoadReport("/" & reportrun.filepath & "/" & reportrun.filename, Nothing)
                 m_rs2008.SetExecutionParameters(pvParameters_RS2008, "en-us")
-                Dim reportrenderstring As String
-                reportrenderstring = renderformat.Format
-
                 Dim devinfo As String
                 devinfo = ("<DeviceInfo><Toolbar>False</Toolbar></DeviceInfo>")
 
                 Dim OutputString2008 As String = ""
 
-                renderReportResult = m_rs2008.Render(reportrenderstring, devinfo, OutputString2008, extension, mimeType, tmp_warnings2008, streamIDs)
+                renderReportResult = m_rs2008.Render(renderformat.Format, devinfo, OutputString2008, extension, mimeType, tmp_warnings2008, streamIDs)
             Else
                 m_logfile.debugLog("Call ReportingServices render function", , LOG_CAT, "NMRCReport.RenderReport.writeRenderFile")
                 renderReportResult = m_rs.Render("/" & reportrun.filepath & "/" & reportrun.filename, renderformat.Format, Nothing, deviceInfo, pvParameters, Nothing, Nothing, extension, mimeType, tmp_pvParameters, warnings, streamIDs)
@@ -412,7 +397,6 @@ Public Class RenderReport
             reportrun.update(nmdbsrvname)
 
             If reportrun.add2filepath() <> "" Then
-                Dim oreportrunpar As New ReportRunPar
                 ReportRunPar.insert("reportfilepathadded", reportrun.add2filepath, reportrun.id, nmdbsrvname)
             End If
 
@@ -479,8 +463,7 @@ Public Class RenderReport
     End Function
 
     Function getReportParameters(ByVal strFullReportPath As String) As RSService.ReportParameter()
-        Dim rp() As RSService.ReportParameter = m_rs.GetReportParameters(strFullReportPath, Nothing, False, Nothing, Nothing)
-        Return rp
+        Return m_rs.GetReportParameters(strFullReportPath, Nothing, False, Nothing, Nothing)
     End Function
 
 End Class

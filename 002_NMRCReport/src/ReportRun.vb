@@ -304,7 +304,6 @@ Public Class ReportRun : Inherits Report
         Dim l_filenameOut As String
         Dim l_layoutnr As Object
         Dim l_replReportTitle As Object
-        Dim l_regex As Regex
 
         l_filenameOut = namesection
 
@@ -347,7 +346,6 @@ Public Class ReportRun : Inherits Report
         l_filenameOut = Replace(l_filenameOut, " ", "_")
 
         ' Remove stange strings
-        l_regex = New Regex("")
         ' Keeps only digits, ASCII letters, underscore and hyphen. Dots, slashes and
         ' backslashes are dropped as well, so a cleaned result can't carry an extension or
         ' nested folders.
@@ -433,11 +431,8 @@ Public Class ReportRun : Inherits Report
         Dim l_getFilter As tgnmdblib.GetFilter
         Dim l_cndFilter As tgnmdblib.CndFilter
 
-        ' Check if read of reportrun is succesfull
-        Dim l_reportRunFound As Object
         Dim vector As tgnmdblib.Vector
         Dim tempdate As Object
-        Dim l_guid As System.Guid
 
         Try
 
@@ -458,15 +453,11 @@ Public Class ReportRun : Inherits Report
 
             If vector.size > 0 Then
 
-                l_reportRunFound = True
-
                 m_id = vector(0)(P_ID)
 
                 ' A stored value that isn't a valid GUID string throws here, and load returns
                 ' False.
-                l_guid = New System.Guid(CStr(vector(0)(ERM_P_UUID).as_string())) 'changes the buidle uuid to string uuid
-
-                m_runuuid = l_guid
+                m_runuuid = New System.Guid(CStr(vector(0)(ERM_P_UUID).as_string())) 'changes the buidle uuid to string uuid
 
                 tempdate = vector(0)(ERM_P_REPORTREF)
                 If IsDBNull(tempdate) Then
@@ -565,7 +556,6 @@ Public Class ReportRun : Inherits Report
 
         Dim th_rsp As tgnmdblib.Object
 
-        Dim l_getFilter As tgnmdblib.GetFilter
         '------------------------------------------------------------------
         '   insert a reportrun, then reload and update it
         '------------------------------------------------------------------
@@ -573,10 +563,6 @@ Public Class ReportRun : Inherits Report
         Debug.Assert(m_reportref <> 0)
 
         Try
-            l_getFilter = New tgnmdblib.GetFilterClass
-            l_getFilter.ObjectType = O_ERMREPORTRUN
-
-
             th_rsp = New tgnmdblib.Object
             th_rsp.ObjectType = O_ERMREPORTRUN
             th_rsp(ERM_P_REPORTREF) = CInt(m_reportref)
@@ -682,11 +668,9 @@ Public Class ReportRun : Inherits Report
     ''' holds the new run, not the old one.
     ''' </summary>
     Public Function copy(Optional ByVal nmdbsrvname As String = "") As Long
-        Dim l_reportRunPar As New ReportRunPar
         Dim l_subscription As New Subscription(nmdbsrvname)
 
         Dim newReportrunref As Long
-        Dim newSubscriptionRef As Long
         Dim returnValue As Long = 0
         Dim oldReportrunref As Long
 
@@ -721,7 +705,6 @@ Public Class ReportRun : Inherits Report
         Try
 
             Dim l_NMDBSrv As Object
-            Dim l_getFilter As New tgnmdblib.GetFilterClass
             Dim th_rsp As New tgnmdblib.Object
 
             th_rsp.ObjectType = O_ERMREPORTRUN

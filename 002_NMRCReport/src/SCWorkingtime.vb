@@ -634,7 +634,6 @@ Public Class SCWorkingtime
     ''' </summary>
     Public Shared Function getTableName(ByVal reportrunref As Long, Optional ByVal nmdbsrvname As String = "") As String
 
-        Dim ReportRunPar As New ReportRunPar
         Dim supportergrouptableref = ReportRunPar.load("supportergrouptableref", reportrunref, nmdbsrvname, "")
         Dim supportertableref = ReportRunPar.load("supportertableref", reportrunref, nmdbsrvname, "")
 
@@ -669,7 +668,6 @@ Public Class SCWorkingtime
     ''' </summary>
     Public Shared Function getRefName(ByVal reportrunref As Long, Optional ByVal nmdbsrvname As String = "") As String
 
-        Dim ReportRunPar As New ReportRunPar
         Dim supportergrouptableref = ReportRunPar.load("supportergrouptableref", reportrunref, nmdbsrvname, "")
         Dim supportertableref = ReportRunPar.load("supportertableref", reportrunref, nmdbsrvname, "")
 
@@ -701,7 +699,6 @@ Public Class SCWorkingtime
     ''' </summary>
     Public Shared Function getAliasName(ByVal reportrunref As Long, Optional ByVal nmdbsrvname As String = "") As String
 
-        Dim ReportRunPar As New ReportRunPar
         Dim supportergrouptableref = ReportRunPar.load("supportergrouptableref", reportrunref, nmdbsrvname, "")
         Dim supportertableref = ReportRunPar.load("supportertableref", reportrunref, nmdbsrvname, "")
 

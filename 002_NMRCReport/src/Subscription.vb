@@ -149,7 +149,6 @@ Public Class Subscription
             Dim tv As Vector = m_srv.srv.get(g, c2)
 
             If tv.size > 0 Then
-                Dim path As Object = ""
                 Dim rset
                 Dim rsetrec
                 For Each rset In tv
@@ -729,8 +728,6 @@ Public Class Subscription
                 'Create subscriber
                 'hidden subscriptions dont need to be updated (are not displayed in "My Subscriptions"
                 'hidden subscriptions are always created with a start date 90sec from now to avoid collision with the webconsole report refresh
-                Dim schedule As New RSService.Schedule
-                Dim scheduleRS2008 As New RS2008.Schedule
                 Dim scheduleDef As New RSService.ScheduleDefinition
                 Dim scheduleDef2008 As New RS2008.ScheduleDefinition
                 scheduleDef.EndDate = Nothing

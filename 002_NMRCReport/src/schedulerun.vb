@@ -94,7 +94,6 @@ Public Class Schedulerun
     Public Function setState(ByVal state As Long) As Boolean
         Try
             Dim srv As New NMDBSrv("")
-            Dim fCndFirst As tgnmdblib.CndFilter = New CndFilterClass()
             Dim Obj As tgnmdblib.[Object] = New ObjectClass()
             Obj.ObjectType = O_ERMSCHEDULERUN
             ' States outside the Int32 range throw here and are logged, and the call returns
