@@ -432,7 +432,7 @@ Public Class ReportRun : Inherits Report
         Dim l_cndFilter As tgnmdblib.CndFilter
 
         Dim vector As tgnmdblib.Vector
-        Dim tempdate As Object
+        Dim l_value As Object
 
         Try
 
@@ -459,8 +459,8 @@ Public Class ReportRun : Inherits Report
                 ' False.
                 m_runuuid = New System.Guid(CStr(vector(0)(ERM_P_UUID).as_string())) 'changes the buidle uuid to string uuid
 
-                tempdate = vector(0)(ERM_P_REPORTREF)
-                If IsDBNull(tempdate) Then
+                l_value = vector(0)(ERM_P_REPORTREF)
+                If IsDBNull(l_value) Then
                     ' Nothing stores 0 in a Long, and init below is then called with reportref
                     ' 0.
                     m_reportref = Nothing
@@ -468,34 +468,34 @@ Public Class ReportRun : Inherits Report
                     m_reportref = vector(0)(ERM_P_REPORTREF)
                 End If
 
-                tempdate = vector(0)(P_START)
-                If IsDBNull(tempdate) Then
+                l_value = vector(0)(P_START)
+                If IsDBNull(l_value) Then
                     ' Null dates are read as 1900-01-01, so update writes that value back
                     ' instead of null.
                     m_starttime = "1900-01-01 00:00"
                 Else
-                    m_starttime = tempdate
+                    m_starttime = l_value
                 End If
 
-                tempdate = vector(0)(P_END)
-                If IsDBNull(tempdate) Then
+                l_value = vector(0)(P_END)
+                If IsDBNull(l_value) Then
                     m_endtime = "1900-01-01 00:00"
                 Else
-                    m_endtime = tempdate
+                    m_endtime = l_value
                 End If
 
-                tempdate = vector(0)(P_CREATED)
-                If IsDBNull(tempdate) Then
+                l_value = vector(0)(P_CREATED)
+                If IsDBNull(l_value) Then
                     m_created = "1900-01-01 00:00"
                 Else
-                    m_created = tempdate
+                    m_created = l_value
                 End If
 
-                tempdate = vector(0)(P_FINISHED)
-                If IsDBNull(tempdate) Then
+                l_value = vector(0)(P_FINISHED)
+                If IsDBNull(l_value) Then
                     m_finished = "1900-01-01 00:00"
                 Else
-                    m_finished = tempdate
+                    m_finished = l_value
                 End If
 
                 m_interval = vector(0)(P_INTERVAL)
@@ -505,20 +505,20 @@ Public Class ReportRun : Inherits Report
                 m_state = vector(0)(P_STATUS)
                 m_scheduled = vector(0)(ERM_P_SCHEDULED)
                 m_scheduleType = vector(0)(ERM_P_SCHEDULETYPE)
-                tempdate = vector(0)(ERM_P_SCHEDULETIME)
-                If IsDBNull(tempdate) Then
+                l_value = vector(0)(ERM_P_SCHEDULETIME)
+                If IsDBNull(l_value) Then
                     m_scheduleTime = Nothing
                 Else
-                    m_scheduleTime = tempdate
+                    m_scheduleTime = l_value
                 End If
 
-                tempdate = vector(0)(ERM_P_SCHEDULEDATE)
-                If IsDBNull(tempdate) Then
+                l_value = vector(0)(ERM_P_SCHEDULEDATE)
+                If IsDBNull(l_value) Then
                     ' A null schedule date becomes 2032-01-01. That is not Nothing, so insert
                     ' and update will store it.
                     m_scheduleDate = "2032-01-01 00:00"
                 Else
-                    m_scheduleDate = tempdate
+                    m_scheduleDate = l_value
                 End If
 
                 m_version = vector(0)(P_VERSION)
@@ -554,7 +554,7 @@ Public Class ReportRun : Inherits Report
 
         Dim l_id As Object
 
-        Dim th_rsp As tgnmdblib.Object
+        Dim l_reportRun As tgnmdblib.Object
 
         '------------------------------------------------------------------
         '   insert a reportrun, then reload and update it
@@ -563,40 +563,40 @@ Public Class ReportRun : Inherits Report
         Debug.Assert(m_reportref <> 0)
 
         Try
-            th_rsp = New tgnmdblib.Object
-            th_rsp.ObjectType = O_ERMREPORTRUN
-            th_rsp(ERM_P_REPORTREF) = CInt(m_reportref)
-            th_rsp(P_START) = m_starttime
-            th_rsp(P_END) = m_endtime
-            th_rsp(P_STATUS) = CInt(STATE_PREPARE_DATA)
-            th_rsp(P_INTERVAL) = m_interval
-            th_rsp(ERM_P_ROIPATH) = ""
-            th_rsp(ERM_P_SCHEDULED) = CInt(m_scheduled)
-            th_rsp(ERM_P_SCHEDULETYPE) = CInt(m_scheduleType)
-            th_rsp(ERM_P_SCHEDULETIME) = CInt(m_scheduleTime)
+            l_reportRun = New tgnmdblib.Object
+            l_reportRun.ObjectType = O_ERMREPORTRUN
+            l_reportRun(ERM_P_REPORTREF) = CInt(m_reportref)
+            l_reportRun(P_START) = m_starttime
+            l_reportRun(P_END) = m_endtime
+            l_reportRun(P_STATUS) = CInt(STATE_PREPARE_DATA)
+            l_reportRun(P_INTERVAL) = m_interval
+            l_reportRun(ERM_P_ROIPATH) = ""
+            l_reportRun(ERM_P_SCHEDULED) = CInt(m_scheduled)
+            l_reportRun(ERM_P_SCHEDULETYPE) = CInt(m_scheduleType)
+            l_reportRun(ERM_P_SCHEDULETIME) = CInt(m_scheduleTime)
 
             ' A Date equal to Nothing (its default value) leaves the column out of the created
             ' object.
             If m_scheduleDate <> Nothing Then
-                th_rsp(ERM_P_SCHEDULEDATE) = m_scheduleDate
+                l_reportRun(ERM_P_SCHEDULEDATE) = m_scheduleDate
             End If
 
-            th_rsp(P_CREATED) = Now
-            th_rsp(P_FINISHED) = Now
-            th_rsp(ERM_P_ROIVERSION) = 1
-            th_rsp(ERM_P_REQUESTID) = ""
-            th_rsp(P_VERSION) = CInt(m_version)
-            th_rsp(ERM_P_USERREF) = CInt(m_createdByUserRef)
+            l_reportRun(P_CREATED) = Now
+            l_reportRun(P_FINISHED) = Now
+            l_reportRun(ERM_P_ROIVERSION) = 1
+            l_reportRun(ERM_P_REQUESTID) = ""
+            l_reportRun(P_VERSION) = CInt(m_version)
+            l_reportRun(ERM_P_USERREF) = CInt(m_createdByUserRef)
 
 
             tempGuid = New tgnmdblib.Uuid
-            th_rsp(ERM_P_UUID) = tempGuid.generate
+            l_reportRun(ERM_P_UUID) = tempGuid.generate
 
             l_NMDBSrv = New NMRCBase.NMDBSrv(nmdbsrvname)
-            l_NMDBSrv.srv.create(th_rsp)
+            l_NMDBSrv.srv.create(l_reportRun)
 
             ' The new id is read from the object after create.
-            l_id = th_rsp(P_ID)
+            l_id = l_reportRun(P_ID)
 
             ' Reload replaces every field with the stored values, including the new id that
             ' update uses as its key.
@@ -626,32 +626,32 @@ Public Class ReportRun : Inherits Report
         Try
             Dim l_NMDBSrv As Object
             Dim l_cndFilter As tgnmdblib.CndFilter
-            Dim th_rsp As tgnmdblib.Object
+            Dim l_reportRun As tgnmdblib.Object
 
-            th_rsp = New tgnmdblib.Object
+            l_reportRun = New tgnmdblib.Object
             l_cndFilter = New tgnmdblib.CndFilterClass
 
-            th_rsp.ObjectType = O_ERMREPORTRUN
+            l_reportRun.ObjectType = O_ERMREPORTRUN
 
-            th_rsp(P_STATUS) = CInt(m_state)
-            th_rsp(P_START) = m_starttime
-            th_rsp(P_END) = m_endtime
-            th_rsp(ERM_P_SCHEDULED) = CInt(m_scheduled)
+            l_reportRun(P_STATUS) = CInt(m_state)
+            l_reportRun(P_START) = m_starttime
+            l_reportRun(P_END) = m_endtime
+            l_reportRun(ERM_P_SCHEDULED) = CInt(m_scheduled)
 
-            th_rsp(ERM_P_SCHEDULETYPE) = CInt(m_scheduleType)
-            th_rsp(ERM_P_SCHEDULETIME) = CInt(m_scheduleTime)
+            l_reportRun(ERM_P_SCHEDULETYPE) = CInt(m_scheduleType)
+            l_reportRun(ERM_P_SCHEDULETIME) = CInt(m_scheduleTime)
             If m_scheduleDate <> Nothing Then
-                th_rsp(ERM_P_SCHEDULEDATE) = m_scheduleDate
+                l_reportRun(ERM_P_SCHEDULEDATE) = m_scheduleDate
             End If
 
-            th_rsp(ERM_P_ROIPATH) = filenameout
-            th_rsp(P_FINISHED) = Now
-            th_rsp(P_VERSION) = CInt(m_version)
+            l_reportRun(ERM_P_ROIPATH) = filenameout
+            l_reportRun(P_FINISHED) = Now
+            l_reportRun(P_VERSION) = CInt(m_version)
 
             l_cndFilter(P_ID).eq(CInt(m_id))
 
             l_NMDBSrv = New NMRCBase.NMDBSrv(nmdbsrvname)
-            l_NMDBSrv.srv.set(th_rsp, l_cndFilter)
+            l_NMDBSrv.srv.set(l_reportRun, l_cndFilter)
 
             Return True
 
@@ -705,16 +705,16 @@ Public Class ReportRun : Inherits Report
         Try
 
             Dim l_NMDBSrv As Object
-            Dim th_rsp As New tgnmdblib.Object
+            Dim l_reportRun As New tgnmdblib.Object
 
-            th_rsp.ObjectType = O_ERMREPORTRUN
+            l_reportRun.ObjectType = O_ERMREPORTRUN
 
-            th_rsp(P_ID) = CInt(m_id)
-            th_rsp(P_STATUS) = CInt(state)
+            l_reportRun(P_ID) = CInt(m_id)
+            l_reportRun(P_STATUS) = CInt(state)
 
             l_NMDBSrv = New NMRCBase.NMDBSrv(nmdbsrvname)
 
-            l_NMDBSrv.srv.set(th_rsp)
+            l_NMDBSrv.srv.set(l_reportRun)
 
             changeState = True
 

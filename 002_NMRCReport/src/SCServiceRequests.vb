@@ -53,20 +53,20 @@ Public Class SCServiceRequests
             cf.field(ERM_P_REPORT).eq(CInt(reportrunref))
             cf.field(P_VALUE).eq("1")
 
-            Dim vecAllDelete As tgnmdblib.Vector = dbSrv.srv.get(gf, cf)
+            Dim vecFlagsSet As tgnmdblib.Vector = dbSrv.srv.get(gf, cf)
 
             ' The list starts with an empty quoted literal so the IN list is never empty and stays
             ' valid SQL when no flag is set. With flags hd_displaycompany and hd_displayproject
             ' set, the list reads '', 'hd_displaycompany', 'hd_displayproject'.
-            Dim strDeleteRunpars As String = "''"
+            Dim strFlagNames As String = "''"
 
-            If vecAllDelete.size > 0 Then
+            If vecFlagsSet.size > 0 Then
 
-                For Each rpRef In vecAllDelete
+                For Each runPar In vecFlagsSet
 
                     ' Prefixing "" turns a null name into an empty string. Doubling single quotes
                     ' keeps a name from closing the SQL literal early.
-                    strDeleteRunpars &= ", '" & Replace("" & rpRef(P_NAME), "'", "''") & "'"
+                    strFlagNames &= ", '" & Replace("" & runPar(P_NAME), "'", "''") & "'"
 
                 Next
 
@@ -77,34 +77,34 @@ Public Class SCServiceRequests
             ' (Company) and 4 (Project) come back. The ids are all distinct, so UNION drops
             ' nothing here. The flag hd_displaysnapshot selects the State row.
             returnValue = " SELECT 1 id,'ErmSCCompany.id' ermscrefname,'ErmSCCompany.name' ermscnamename,'ErmSCCube.companyref' cubefieldrefname,  'ErmSCCompany' tablename,'Company' alias,'Companies' aliaspl " & _
-            " WHERE 'hd_displaycompany' in (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaycompany' in (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 2 id, 'ErmSCCostcenter.id' ermscrefname,'ErmSCCostcenter.name' ermscnamename,'ErmSCCube.costcenterref' cubefieldrefname, 'ErmSCCostcenter' tablename,'Costcenter' alias,'Costcenters' aliaspl " & _
-            " WHERE 'hd_displaycostcenter' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaycostcenter' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 3 id, 'ErmSCCategory.id' ermscrefname,'ErmSCCategory.name' ermscnamename,'ErmSCCube.categoryref' cubefieldrefname,  'ErmSCCategory' tablename,'Category' alias,'Categories' aliaspl " & _
-            " WHERE 'hd_displaycategory' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaycategory' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 4 id,'ErmSCProject.id' ermscrefname,'ErmSCProject.name' ermscnamename,'ErmSCCube.projectref' cubefieldrefname,  'ErmSCProject' tablename,'Project' alias,'Projects' aliaspl " & _
-            " WHERE 'hd_displayproject' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displayproject' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 5 id,'ErmSCLocation.id' ermscrefname,'ErmSCLocation.name' ermscnamename,'ErmSCCube.locationref' cubefieldrefname,  'ErmSCLocation' tablename,'Location' alias,'Locations' aliaspl " & _
-            " WHERE 'hd_displaylocation' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaylocation' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 6 id,'ErmSCDepartment.id' ermscrefname,'ErmSCDepartment.name' ermscnamename,'ErmSCCube.departmentref' cubefieldrefname,  'ErmSCDepartment' tablename,'Department' alias,'Departments' aliaspl " & _
-            " WHERE 'hd_displaydepartment' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaydepartment' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 7 id,'ErmSCPriority.id' ermscrefname,'ErmSCPriority.name' ermscnamename,'ErmSCCube.priorityref' cubefieldrefname,  'ErmSCPriority' tablename,'Priority' alias,'Priorities' aliaspl " & _
-            " WHERE 'hd_displaypriority' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaypriority' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 8 id,'ErmSCSupporterUserdata.userref' ermscrefname,'ErmSCSupporterUserdata.fullname' ermscnamename,'ErmSCCube.agentuserref' cubefieldrefname,  'ErmSCSupporterUserdata' tablename,'Supporter' alias,'Supporters' aliaspl " & _
-            " WHERE 'hd_displaysupporter' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaysupporter' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 9 id,'ErmSCGroup.id' ermscrefname,'ErmSCGroup.name' ermscnamename,'ErmSCCube.groupref' cubefieldrefname,  'ErmSCGroup' tablename,'Supporter Group' alias,'Supporter Groups' aliaspl " & _
-            " WHERE 'hd_displaysupportergroup' IN (" & strDeleteRunpars & ")" & _
+            " WHERE 'hd_displaysupportergroup' IN (" & strFlagNames & ")" & _
             " UNION " & _
             " SELECT 10 id,'ErmSCState.id' ermscrefname,'ErmSCState.defaultname' ermscnamename,'ErmSCCube.stateref' cubefieldrefname,  'ErmSCState' tablename,'State' alias,'States' aliaspl " & _
-            " WHERE 'hd_displaysnapshot' IN (" & strDeleteRunpars & ") "
+            " WHERE 'hd_displaysnapshot' IN (" & strFlagNames & ") "
 
 
         Catch ex As Exception

@@ -595,7 +595,7 @@ Public Class Subscription
                     Dim validStartDateTime As Boolean = False
                     Dim startDateTime As String
                     Dim match As String = r.Match(schedule).Groups(0).Value
-                    Dim datestr As DateTime
+                    Dim currentStart As DateTime
                     ' A failed match gives an empty string, so TryParse runs only on a hit. A real
                     ' hit is always longer than 19 characters, because the 19-character timestamp
                     ' is followed by "+01:00</StartDateTime".
@@ -603,13 +603,13 @@ Public Class Subscription
                         ' Group 1 carries no offset, so TryParse reads it as an unspecified local
                         ' time. Comparing it with Now is therefore only correct when the server's
                         ' local time is +01:00.
-                        validStartDateTime = DateTime.TryParse(r.Match(schedule).Groups(1).Value, datestr)
+                        validStartDateTime = DateTime.TryParse(r.Match(schedule).Groups(1).Value, currentStart)
                     End If
-                    ' The And operator evaluates all three terms. When parsing failed, datestr is
+                    ' The And operator evaluates all three terms. When parsing failed, currentStart is
                     ' still DateTime.MinValue, but the False flag keeps the whole test false.
                     ' Subscriptions that have already run, or whose start lies less than 2 minutes
                     ' in the past, are left unchanged.
-                    If Not subscription.LastExecutedSpecified And validStartDateTime And datestr.AddMinutes(2) < DateTime.Now Then
+                    If Not subscription.LastExecutedSpecified And validStartDateTime And currentStart.AddMinutes(2) < DateTime.Now Then
                         beginDateIncrease = Now.AddMinutes(5)
                         startDateTime = NMRCBase.DateAndTime.XMLFormat(beginDateIncrease)
                         ' The new time is written back with ".000+01:00", so the moved
@@ -641,11 +641,11 @@ Public Class Subscription
                     Dim validStartDateTime As Boolean = False
                     Dim startDateTime As String
                     Dim match As String = r.Match(schedule).Groups(0).Value
-                    Dim datestr As DateTime
+                    Dim currentStart As DateTime
                     If match.Length > 19 Then
-                        validStartDateTime = DateTime.TryParse(r.Match(schedule).Groups(1).Value, datestr)
+                        validStartDateTime = DateTime.TryParse(r.Match(schedule).Groups(1).Value, currentStart)
                     End If
-                    If Not subscription.LastExecutedSpecified And validStartDateTime And datestr.AddMinutes(2) < DateTime.Now Then
+                    If Not subscription.LastExecutedSpecified And validStartDateTime And currentStart.AddMinutes(2) < DateTime.Now Then
                         beginDateIncrease = Now.AddMinutes(5)
                         startDateTime = NMRCBase.DateAndTime.XMLFormat(beginDateIncrease)
                         matching = System.Text.RegularExpressions.Regex.Replace(schedule, pattern, startDateTime & ".000+01:00</StartDateTime")
