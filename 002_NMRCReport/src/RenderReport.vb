@@ -50,7 +50,7 @@ Public Class RenderReport
             m_rs2008.Timeout = _timeout
             m_logfile.infoLog("Use Timeout value: " & _timeout, LOG_CAT, "NMRCReport.RenderReport.New")
         Catch ex As Exception
-            m_logfile.errorLog(ex.Message.ToString, LOG_CAT, "NMRCReport.RenderReport.New")
+            m_logfile.errorLog(ex.Message, LOG_CAT, "NMRCReport.RenderReport.New")
         End Try
     End Sub
 
@@ -77,7 +77,7 @@ Public Class RenderReport
             End If
 
         Catch ex As Exception
-            strback &= "<font color=""red""><li>Error:" & ex.Message.ToString & "</li></font>"
+            strback &= "<font color=""red""><li>Error:" & ex.Message & "</li></font>"
         End Try
 
         Return strback
@@ -210,9 +210,9 @@ Public Class RenderReport
             Return successsavingreportrun
 
         Catch ex As Exception
-            m_logfile.errorLog("Error while rendering report: " & ex.Message.ToString, LOG_CAT, "NMRCReport.RenderReport.generate")
+            m_logfile.errorLog("Error while rendering report: " & ex.Message, LOG_CAT, "NMRCReport.RenderReport.generate")
             ' Logging accumulates HTML error items across calls and is never cleared here.
-            Logging &= "<font color=""red""><li>Error: " & ex.Message.ToString & "</li></font> "
+            Logging &= "<font color=""red""><li>Error: " & ex.Message & "</li></font> "
             Return False
 
         End Try
@@ -428,8 +428,8 @@ Public Class RenderReport
             Return True
 
         Catch ex As Exception
-            m_logfile.errorLog("Error while generating Report (" & FullFileName & ") " & ex.Message.ToString, LOG_CAT, "NMRCReport.RenderReport.writeRenderFile")
-            Logging &= "<font color=""red""><li>Error: " & ex.Message.ToString & "</li></font> "
+            m_logfile.errorLog("Error while generating Report (" & FullFileName & ") " & ex.Message, LOG_CAT, "NMRCReport.RenderReport.writeRenderFile")
+            Logging &= "<font color=""red""><li>Error: " & ex.Message & "</li></font> "
             Return False
         Finally
             If fs IsNot Nothing Then fs.Close()

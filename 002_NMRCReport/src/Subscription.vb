@@ -788,7 +788,7 @@ Public Class Subscription
             create = True
         Catch e As Exception
             Dim l As New LogFile
-            l.errorLog("Error while creating subscription: " & e.Message.ToString, LOG_CAT, "NMRCReport.Subscription.create", 0)
+            l.errorLog("Error while creating subscription: " & e.Message, LOG_CAT, "NMRCReport.Subscription.create", 0)
             create = False
         End Try
     End Function
