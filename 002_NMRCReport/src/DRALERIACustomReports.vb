@@ -5,7 +5,6 @@ Imports System.Text
 Imports System.Net.Mail
 
 Public Class DRALERIACustomReports
-    Inherits System.Object
 
     Const LOG_CAT As String = "NMRCReport"
 

@@ -483,7 +483,7 @@ Public Class Subscription
     Public Function copy(ByVal reportrunrefsource As Long, ByVal reportrunreftarget As Long) As Boolean
         Try
             Dim f As New GetFilter
-            Dim r As New tgnmdblib.Object
+            Dim r As tgnmdblib.Object
             Dim c As New CndFilter
 
             c.Item(ERM_P_REPORTRUNREF).eq(CInt(reportrunreftarget))
@@ -585,7 +585,7 @@ Public Class Subscription
                 Dim subscriptions() As RS2008.Subscription = Nothing
                 subscriptions = m_rs2008.ListSubscriptions(reportname, Nothing)
                 For Each subscription In subscriptions
-                    matching = m_rs2008.GetSubscriptionProperties(subscription.SubscriptionID, extensionSettings, description, activeState, status, eventType, schedule, parameters)
+                    m_rs2008.GetSubscriptionProperties(subscription.SubscriptionID, extensionSettings, description, activeState, status, eventType, schedule, parameters)
 
                     ' The pattern only matches a start time with the offset +01:00 directly before
                     ' </StartDateTime. Group 1 is the timestamp without the offset. Schedules
@@ -633,7 +633,7 @@ Public Class Subscription
                 Dim subscriptions() As RSService.Subscription = Nothing
                 subscriptions = m_rs.ListSubscriptions(reportname, Nothing)
                 For Each subscription In subscriptions
-                    matching = m_rs.GetSubscriptionProperties(subscription.SubscriptionID, extensionSettings, description, activeState, status, eventType, schedule, parameters)
+                    m_rs.GetSubscriptionProperties(subscription.SubscriptionID, extensionSettings, description, activeState, status, eventType, schedule, parameters)
 
 
                     Dim pattern = "(\d{4}-\d{2}-\d{2}T\d{2}:\d{2}:\d{2}(\.\d*)?)\+01\:00\<\/StartDateTime"

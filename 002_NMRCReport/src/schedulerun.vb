@@ -50,7 +50,7 @@ Public Class Schedulerun
     'read the last state from the db by an get 
     'sorted by cdatetime.  
     'The state an the date could will be stored
-    'at the member attributes m_state and m_date
+    'at the member attributes m_state and m_lastrun
     '------------------------------------------------------------
     Public Function getState() As Boolean
         ' The state is preset to ERROROCCURRED, so an empty table or an exception leaves this
